@@ -271,6 +271,7 @@ Friend Class frmMain
             '-- Remove handlers
             RemoveHandler DiskBenchmark.LogStatus, AddressOf UpdateStatusBar
             RemoveHandler DiskBenchmark.LogText, AddressOf Log.AddEntrySub
+            Log.Dispose()
             RemoveHandler DiskBenchmark.LogText, AddressOf AddText
 
         Catch ex As Exception
@@ -337,6 +338,7 @@ Friend Class frmMain
             '-- Remove handlers
             RemoveHandler DiskBenchmark.LogStatus, AddressOf UpdateStatusBar
             RemoveHandler DiskBenchmark.LogText, AddressOf Log.AddEntrySub
+            Log.Dispose()
             RemoveHandler DiskBenchmark.LogText, AddressOf AddText
 
         Catch ex As Exception

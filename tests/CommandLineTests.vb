@@ -43,6 +43,33 @@ Public Class CommandLineTests
     End Sub
 
     <Fact>
+    Public Sub BenchLinesFromTheCommandLineThreadReachTheWindow()
+        Using objMain As frmMain = ShowMain()
+            Dim objError As Exception = Nothing
+            Dim objThread As New Threading.Thread(Sub()
+                                                      Try
+                                                          objMain.AddText("Copy File Bench started...")
+                                                          objMain.UpdateStatusBar("Copy")
+                                                      Catch ex As Exception
+                                                          objError = ex
+                                                      End Try
+                                                  End Sub)
+            System.Windows.Forms.Control.CheckForIllegalCrossThreadCalls = True
+            Try
+                objThread.Start()
+                While objThread.IsAlive
+                    System.Windows.Forms.Application.DoEvents()
+                End While
+            Finally
+                System.Windows.Forms.Control.CheckForIllegalCrossThreadCalls = False
+            End Try
+            Assert.Null(objError)
+            Assert.Contains("Copy File Bench started...", objMain.txtOutput.Text)
+            Assert.Equal("Copy", objMain.sbInfo.Panels(0).Text)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ArgumentsMatchInAnyCaseAndKeepEqualSignsInValues()
         Dim objHandler As New ArgumentHandler(New String() {"/copyFile", "Source=C:\a=b.txt", "/OUTPUT="})
         Assert.True(objHandler.CheckArgumentKey("COPYFILE"))

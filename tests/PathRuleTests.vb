@@ -14,13 +14,16 @@ Public Class PathRuleTests
     End Sub
 
     <Fact>
-    Public Sub FileTreeRefusesADestinationInsideTheSourceInAnyCase()
+    Public Sub FileTreeRefusesADestinationInsideTheSourceInAnyCaseButNotASibling()
         Dim strSource As String = Path.Combine(NewFolder(), "Source")
         Directory.CreateDirectory(strSource)
         File.WriteAllText(Path.Combine(strSource, "a.txt"), "a")
         Dim strDestination As String = strSource.Substring(0, strSource.Length - 6) & "SOURCE\inside"
         Assert.False(New FileTree(strSource, strDestination, False).CopyTree())
         Assert.False(Directory.Exists(strSource.Substring(0, strSource.Length - 6) & "SOURCE"))
+
+        Assert.True(New FileTree(strSource, strSource & "-copy", False).CopyTree())
+        Assert.Equal("a", File.ReadAllText(Path.Combine(strSource & "-copy", "a.txt")))
     End Sub
 
 End Class

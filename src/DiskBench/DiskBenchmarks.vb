@@ -265,7 +265,8 @@ Public Class DiskBenchmarks
 
             m_strState = "Writing " & m_strDestination
             System.Windows.Forms.Application.DoEvents()
-            sw = New System.IO.StreamWriter(m_strDestination)
+            ' One byte a character, so the padding "Å" keeps the file at the size reported.
+            sw = New System.IO.StreamWriter(m_strDestination, False, System.Text.Encoding.GetEncoding(28591))
 
             TimeIt.StartTiming()
             For i = 1 To m_intBlocks
@@ -293,6 +294,11 @@ Public Class DiskBenchmarks
 
         Finally
             strString = ""
+            ' Releases the file when a write failed; after a successful run it is already closed.
+            Try
+                sw.Close()
+            Catch
+            End Try
             ' Set in Finally so State ends at Finished after both success and failure.
             m_strState = "Finished"
         End Try

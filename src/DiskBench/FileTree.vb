@@ -241,7 +241,7 @@ Friend Class FileTree
             If dirSInfo.Exists Then
                 ' Checked at every recursion level. If the destination lay under the source, the
                 ' walk would copy the new destination folders back into themselves.
-                If m_SU.StartsWith(p_strDPath, p_strSPath) Then
+                If m_SU.StartsWith(m_SU.CheckPathEnding(p_strDPath), m_SU.CheckPathEnding(p_strSPath)) Then
                     SendInfo(p_strDPath & " starts with " & p_strSPath & ", skipping...", System.Drawing.Color.Red)
                     Return False
                 End If
@@ -308,7 +308,7 @@ Friend Class FileTree
 
             dirSInfo = New DirectoryInfo(p_strSPath)
             If dirSInfo.Exists Then
-                If m_SU.StartsWith(p_strDPath, p_strSPath) Then
+                If m_SU.StartsWith(m_SU.CheckPathEnding(p_strDPath), m_SU.CheckPathEnding(p_strSPath)) Then
                     SendInfo(p_strDPath & " starts with " & p_strSPath & ", skipping...", System.Drawing.Color.Red)
                     Return False
                 End If

@@ -283,7 +283,7 @@ Friend Class FileUtilities
         Try
             ClearLastError()
 
-            ReDim b(CInt(GetFileSize(p_strFileName)))
+            ReDim b(CInt(GetFileSize(p_strFileName)) - 1)
 
             fsOutStream = New FileStream(p_strFileName, FileMode.Open, FileAccess.Read)
             fsOutStream.Read(b, 0, CInt(GetFileSize(p_strFileName)))
@@ -948,6 +948,7 @@ Friend Class FileUtilities
         Dim i As Integer
 
         Dim lngBytesRead1 As Integer
+        Dim lngBytesRead2 As Integer
 
         Try
             fsOutStream1 = IO.File.Open(p_strFile1, FileMode.Open, FileAccess.Read, FileShare.Read)
@@ -961,11 +962,18 @@ Friend Class FileUtilities
                 ' event handlers run before this method returns.
                 System.Windows.Forms.Application.DoEvents()
 
-                lngBytesRead1 = fsOutStream2.Read(baData2, 0, 524288)
+                lngBytesRead2 = fsOutStream2.Read(baData2, 0, 524288)
                 System.Windows.Forms.Application.DoEvents()
 
-                For i = 0 To lngBytesRead1
+                If lngBytesRead1 <> lngBytesRead2 Then
+                    fsOutStream1.Close()
+                    fsOutStream2.Close()
+                    Return False
+                End If
+                For i = 0 To lngBytesRead1 - 1
                     If baData1(i) <> baData2(i) Then
+                        fsOutStream1.Close()
+                        fsOutStream2.Close()
                         Return False
                     End If
                 Next i

@@ -13,6 +13,8 @@ Class Logger
   Private Const cISODateTimeFormat As String = "yyyy-MM-dd HH:mm:ss"
   Private Const cISODateFormat As String = "yyyy-MM-dd"
   Private m_colLoggEntry As New Collection
+  ' FlushLogData replaces m_colLoggEntry, so AddEntry and FlushLogData lock on this object instead.
+  Private ReadOnly m_objLock As New Object
   Private m_strLogDir As String
   Private m_strLogName As String
   Private m_blnAddDateToFileName As Boolean
@@ -86,6 +88,7 @@ Class Logger
 
   Private Function CreateLogThread() As Boolean
     Try
+      Me.m_blnStopLogging = False
       Me.m_TH = New Threading.Thread(AddressOf Me.LogWriter)
       Me.m_TH.IsBackground = True
       Me.m_TH.Name = "Logger.LogWriter"
@@ -123,7 +126,7 @@ Class Logger
       strBuffer.Append(p_strText)
       strLoggEntry = strBuffer.ToString
       objNewLoggEntry = New LogEntry(strLoggEntry)
-      SyncLock m_colLoggEntry
+      SyncLock m_objLock
         Me.m_colLoggEntry.Add(objNewLoggEntry)
         If Me.m_colLoggEntry.Count >= Logger.cWarningNumberItems Then
           ' Warns at 5000 pending entries and again at every further 1000 (6000, 7000, ...), not
@@ -190,7 +193,6 @@ Class Logger
 
   Private Sub LogWriter()
     Try
-      Me.m_blnStopLogging = False
       ' The stop flag is checked only after each sleep, so the thread ends within one interval
       ' after Dispose.
       While Not Me.m_blnStopLogging
@@ -212,7 +214,7 @@ Class Logger
     Dim objLogFileStream As System.IO.StreamWriter
 
     Try
-      SyncLock m_colLoggEntry
+      SyncLock m_objLock
         If Me.m_colLoggEntry.Count <> 0 Then
           ' The path is recomputed when the day changes, so with the date in the name a new file
           ' starts each day. For example, name "app" and extension "log" give "app
@@ -226,6 +228,8 @@ Class Logger
             Me.m_dtLastLogDate = Now.Date
           End If
           objLogFileStream = System.IO.File.AppendText(Me.m_strPath)
+          ' Each line reaches the file before its entry is marked logged, so a failed write is retried.
+          objLogFileStream.AutoFlush = True
           ' A Collection is 1-based.
           For intIndex = 1 To m_colLoggEntry.Count
             objLogEntry = m_colLoggEntry.Item(intIndex)

@@ -151,6 +151,11 @@ Friend Class frmMain
 
     Public Sub AddText(ByVal p_strText As String)
         Dim Util As StringUtilities = New StringUtilities()
+        ' A command-line run logs from its worker thread; the controls are used on their own thread.
+        If Me.InvokeRequired Then
+            Me.Invoke(New Action(Of String)(AddressOf AddText), p_strText)
+            Exit Sub
+        End If
         Try
             Me.txtOutput.AppendText(p_strText + ControlChars.CrLf)
             '-- Yield to make sure the system stays responsive
@@ -163,6 +168,10 @@ Friend Class frmMain
     End Sub
 
     Public Sub UpdateStatusBar(ByVal strText As String)
+        If Me.InvokeRequired Then
+            Me.Invoke(New Action(Of String)(AddressOf UpdateStatusBar), strText)
+            Exit Sub
+        End If
         Try
             ' The status bar holds a single panel (Info). Any failure to set its text is
             ' swallowed.
@@ -200,7 +209,7 @@ Friend Class frmMain
     Private Sub Execute()
         Dim DiskBenchmark As DiskBenchmarks = New DiskBenchmarks()
         Try
-            Cursor = Cursors.WaitCursor
+            Me.Invoke(New MethodInvoker(Sub() Cursor = Cursors.WaitCursor))
 
             ' If both COPYFILE and COPYDIR are given, only the file copy runs.
             If (MyAppl.AH.CheckArgumentKey("COPYFILE")) Then
@@ -214,7 +223,7 @@ Friend Class frmMain
         Finally
             ' The End that follows terminates the whole application, so a command-line run never
             ' leaves the form open.
-            Cursor = Cursors.Default
+            Me.Invoke(New MethodInvoker(Sub() Cursor = Cursors.Default))
             End
         End Try
     End Sub

@@ -284,7 +284,7 @@ Class FileTree
                 ' A destination inside the source would be listed again by GetDirectories as the
                 ' copy creates it. The walk is therefore refused and returns False before anything
                 ' is created.
-                If StringUtilities.StartsWith(p_strDPath, p_strSPath) Then
+                If StringUtilities.StartsWith(StringUtilities.CheckPathEnding(p_strDPath), StringUtilities.CheckPathEnding(p_strSPath)) Then
                     SendInfo(p_strDPath & " starts with " & p_strSPath & ", skipping...", Color.Red)
                     Return False
                 End If
@@ -373,7 +373,7 @@ Class FileTree
             objSDir = New DirectoryInfo(p_strSPath)
             If objSDir.Exists Then
 
-                If StringUtilities.StartsWith(p_strDPath, p_strSPath) Then
+                If StringUtilities.StartsWith(StringUtilities.CheckPathEnding(p_strDPath), StringUtilities.CheckPathEnding(p_strSPath)) Then
                     SendInfo(p_strDPath & " starts with " & p_strSPath & ", skipping...", Color.Red)
                     Return False
                 End If

@@ -1,6 +1,6 @@
 Namespace DiskBench
 ''' <summary>
-''' File comparison and reading in FileUtilities.
+''' File comparison and reading in FileUtilities, and the byte strings of NumberUtilities.
 ''' </summary>
 Public Class FileUtilitiesTests
 
@@ -26,6 +26,12 @@ Public Class FileUtilitiesTests
         Dim strFile As String = Path.Combine(NewFolder(), "text.txt")
         File.WriteAllText(strFile, "abc")
         Assert.Equal("abc", New FileUtilities().GetFileString(strFile, Text.Encoding.ASCII))
+    End Sub
+
+    <Fact>
+    Public Sub ByteStringWithTheHighBitSetGivesANegativeNumber()
+        ' Mono's default encoding is UTF-8, where "ÿ" is the two bytes C3 BF.
+        Assert.Equal(&HC3BF4142, ElraVan.Common.NumberUtilities.ByteStringToLong("ÿAB"))
     End Sub
 
 End Class

@@ -317,7 +317,7 @@ Namespace ElraVan.Common
             If (SourceDir.Exists) Then
                ' A destination inside the source would make the walk descend into folders it has
                ' just created. The check is repeated at every level of the recursion.
-               If (StringUtilities.StartsWith(p_strDPath, p_strSPath) = True) Then
+               If (StringUtilities.StartsWith(StringUtilities.CheckPathEnding(p_strDPath), StringUtilities.CheckPathEnding(p_strSPath)) = True) Then
                   SendInfo(String.Format("{0} starts with {1}, skipping...", p_strDPath, p_strSPath), Drawing.Color.Red)
                   Return False
                   End If
@@ -418,7 +418,7 @@ Namespace ElraVan.Common
                ' Check that upper folder does not start with lower folder,
                ' else we´ll get something like C:\TEMP\MySource is messejing up
                ' when reading files from C:\Temp\MySource\MySource\* (just copyed the SubDir last time) 
-               If (StringUtilities.StartsWith(p_strDPath, p_strSPath) = True) Then
+               If (StringUtilities.StartsWith(StringUtilities.CheckPathEnding(p_strDPath), StringUtilities.CheckPathEnding(p_strSPath)) = True) Then
                   SendInfo(String.Format("{0} starts with {1}, skipping...", p_strDPath, p_strSPath), Drawing.Color.Red)
                   pCopyTree = False
                   Exit Function

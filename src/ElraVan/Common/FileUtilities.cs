@@ -969,8 +969,9 @@ namespace ElraVan.Common
                     while (vBytesRead > 0)
                     {
                         vBytesRead = vFS1.Read(vBuffer1, 0, 524288);
-                        vBytesRead = vFS2.Read(vBuffer2, 0, 524288);
-                        for (int vPosition = 0; vPosition <= vBytesRead; vPosition++)
+                        if (vFS2.Read(vBuffer2, 0, 524288) != vBytesRead)
+                            return false;
+                        for (int vPosition = 0; vPosition < vBytesRead; vPosition++)
                         {
                             if (vBuffer1[vPosition] != vBuffer2[vPosition])
                                 return false;

@@ -77,7 +77,7 @@ Namespace ElraVan.Common
 			Next _bytCurrentByte
 
 			'Rückgabe des konvertierten Wertes inklusive Konvertierungsversuch in den Typ Integer.
-			ByteStringToLong = CInt("&H" & _strHexString.ToString)
+			ByteStringToLong = Integer.Parse(_strHexString.ToString, Globalization.NumberStyles.AllowHexSpecifier)
 		End Function ' ByteStringToLong ( String ) As Integer
 
 		''' <summary>

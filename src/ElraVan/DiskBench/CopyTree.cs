@@ -82,10 +82,10 @@ namespace ElraVan.DiskBench
                 if (pDestinationPath == "") return false;
                 DirectoryInfo sourceDir = new DirectoryInfo(pSourcePath);
                 if (sourceDir.Exists) {
-                    // A destination that begins with the source path is refused, since copying
-                    // into it would recurse into the new copies. The test is a plain prefix match,
-                    // so a sibling such as "C:\Data2" under source "C:\Data" is refused as well.
-                    if (StringUtilities.StartsWith(pDestinationPath, pSourcePath)) {
+                    // A destination inside the source path is refused, since copying into it would
+                    // recurse into the new copies. Both paths end with a backslash for the test, so
+                    // a sibling such as "C:\Data2" under source "C:\Data" is copied.
+                    if (StringUtilities.StartsWith(StringUtilities.CheckPathEnding(pDestinationPath), StringUtilities.CheckPathEnding(pSourcePath))) {
                         // destination is subdir of sourcedir -> not allowed!
                         return false;
                     }
@@ -135,6 +135,7 @@ namespace ElraVan.DiskBench
                 // The size is read before copying, so the event reports the source length even if
                 // the copy changes or locks the file.
                 long fileSize = info.Length;
+                if (DontReplaceExistingFiles && File.Exists(pDestinationFile)) return true;
                 if (mFU.CopyFile(pSourceFile, pDestinationFile)) {
                     // FileCopied is raised only after a successful copy. A benchmark summing these
                     // sizes therefore counts only bytes that were actually written.

@@ -214,9 +214,9 @@ namespace ElraVan.DiskBench
                 // ===== execute test on file write =====
                 TimeIt zeit = new TimeIt();
                 long lnganzeit = zeit.Time(delegate {
-                    // StreamWriter writes UTF-8 by default. The padding character "Å" takes two
-                    // bytes there, so the file can be larger than the requested size.
-                    using (StreamWriter writer = new StreamWriter(mDestination)) {
+                    // One byte a character, so the padding character "Å" keeps the file at the
+                    // requested size.
+                    using (StreamWriter writer = new StreamWriter(mDestination, false, Encoding.GetEncoding(28591))) {
                         int blockCount = mBlocks;
                         // The string is built before the timer starts, so only the writes and the
                         // close on dispose are measured.

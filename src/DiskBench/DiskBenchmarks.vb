@@ -336,7 +336,7 @@ Public Class DiskBenchmarks
 
         ' Here blocks is the buffer size in MB: 4 gives 4,194,304 bytes. It must stay below 2048
         ' so the Integer product fits.
-        intReadBufSize = CInt(m_intBlocks * 1024 * 1024)
+        intReadBufSize = m_intBlocks * 1024 * 1024
         ' ReDim takes the upper bound, so the array has one byte more than the read size.
         ReDim ReadBuffer(intReadBufSize)
 

@@ -243,7 +243,7 @@ Friend Class FileUtilities
         ' On failure this returns "" without recording a last error.
         If lngReturn = NOERROR Then
             strPath = Space(512)
-            lngReturn = SHGetPathFromIDList(CInt(pidl.mkid.cb), strPath)
+            lngReturn = SHGetPathFromIDList(pidl.mkid.cb, strPath)
             GetSpecialPath = Left(strPath, InStr(strPath, Chr(0)) - 1)
         Else
             GetSpecialPath = ""

@@ -375,7 +375,7 @@ Friend Class frmMain
             End If
             Dim dlgResult As DialogResult = dlgOpen.ShowDialog()
             If (dlgResult = DialogResult.OK) Then
-                Me.txtSource.Text = CStr(dlgOpen.FileName)
+                Me.txtSource.Text = dlgOpen.FileName
             End If
         Catch ex As Exception
             MsgBox(Me.GetType().FullName & "." & System.Reflection.MethodBase.GetCurrentMethod().Name & ": " & CStr(Err.Number) & ": " & Err.Description)
@@ -536,13 +536,13 @@ Friend Class frmMain
             Dim CreateFileThread1 As Threading.Thread
             ' Calling CalculateFileSize here also refreshes the size label. An invalid block size
             ' reaches the bench as 0 bytes. numBlocks is limited to 1..1000 by the designer.
-            DiskBenchmark1.SetCreateFileBenchParams(txtNewFileName.Text, CType(chkRemove.Checked, Boolean), Me.CalculateFileSize, CType(Me.numBlocks.Value, Integer))
+            DiskBenchmark1.SetCreateFileBenchParams(txtNewFileName.Text, chkRemove.Checked, Me.CalculateFileSize, CType(Me.numBlocks.Value, Integer))
             CreateFileThread1 = New Threading.Thread(AddressOf DiskBenchmark1.CreateFileBench)
             CreateFileThread1.Name = "CreateFileBench1"
             CreateFileThread1.IsBackground = True
             Dim CreateFileThread2 As Threading.Thread
             If (TwoThreads) Then
-                DiskBenchmark2.SetCreateFileBenchParams(txtNewFileName2.Text, CType(chkRemove.Checked, Boolean), Me.CalculateFileSize, CType(Me.numBlocks.Value, Integer))
+                DiskBenchmark2.SetCreateFileBenchParams(txtNewFileName2.Text, chkRemove.Checked, Me.CalculateFileSize, CType(Me.numBlocks.Value, Integer))
                 CreateFileThread2 = New Threading.Thread(AddressOf DiskBenchmark2.CreateFileBench)
                 CreateFileThread2.Name = "CreateFileBench2"
                 CreateFileThread2.IsBackground = True
@@ -602,7 +602,7 @@ Friend Class frmMain
             ' large for Long throws and also ends in the 0 return.
             lngSize = CLng(lngSize * Me.numBlocks.Value)
             Me.lblFileSize.Text = "(File size will be " + GetSize(lngSize) + "; " + txtBlockSize.Text + " " + cboSizeMagnitude.Text + " * " + Me.numBlocks.Value.ToString + " blocks)"
-            Return CLng(lngSize)
+            Return lngSize
         Catch
         End Try
     End Function
@@ -674,7 +674,7 @@ Friend Class frmMain
                         MessageBox.Show("Sorry. Diskbench doesn't read 0 byte files", "No 0 byte files allowed", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                         Exit Sub
                     End If
-                    Me.txtReadSourceFile.Text = CStr(dlgOpen.FileName)
+                    Me.txtReadSourceFile.Text = dlgOpen.FileName
                 Finally
 
                 End Try
@@ -710,7 +710,7 @@ Friend Class frmMain
                         MessageBox.Show("Sorry. Diskbench doesn't read 0 byte files", "No 0 byte files allowed", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                         Exit Sub
                     End If
-                    Me.txtReadSourceFile2.Text = CStr(dlgOpen.FileName)
+                    Me.txtReadSourceFile2.Text = dlgOpen.FileName
                 Finally
 
                 End Try
@@ -900,13 +900,13 @@ Friend Class frmMain
             For intCount As Integer = 0 To cboBatchSizeMagnitude.SelectedIndex
                 lngBlockSize = lngBlockSize * 1024
             Next
-            lngInitialSize = CLng(lngBlockSize * lngNumblocks)
+            lngInitialSize = lngBlockSize * lngNumblocks
 
             Dim lngLastFileSize As Long
             ' The last file is pass (increments - 1) of the batch loop: (increase * (increments -
             ' 1) + initial blocks) * block size. With the defaults of 2 MB, 24 initial blocks,
             ' increase 2 and 10 creates, that is (2 * 9 + 24) * 2 MB = 84 MB.
-            lngLastFileSize = CLng((lngIncreaseSize * (lngCreateIncrements - 1) + lngNumblocks) * lngBlockSize)
+            lngLastFileSize = (lngIncreaseSize * (lngCreateIncrements - 1) + lngNumblocks) * lngBlockSize
             Me.lblBatchInitialSize.Text = "(Initial file size will be " + GetSize(lngInitialSize) + ")"
             Me.lblBatchLastFileSize.Text = "(Last file size will be " + GetSize(lngLastFileSize) + ")"
             Return True
@@ -954,7 +954,7 @@ Friend Class frmMain
                 ' Pass n writes (n * increase + initial blocks) blocks. With the defaults that is
                 ' 48 MB, then 52 MB, and so on up to 84 MB at n = 9, matching the label from
                 ' CalculateBatchFileSize.
-                lngFilesize = CLng(lngBlockSize * (lngCount * lngIncreaseSize + lngNumblocks))
+                lngFilesize = lngBlockSize * (lngCount * lngIncreaseSize + lngNumblocks)
 
                 Dim DiskBenchmark As DiskBenchmarks = New DiskBenchmarks()
                 ' The remove flag is always True here, where the Create File tab passes chkRemove.

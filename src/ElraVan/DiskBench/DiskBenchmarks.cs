@@ -88,9 +88,9 @@ namespace ElraVan.DiskBench
                 // ===== execute test on file copy =====
 
                 mResult = string.Format("Copied {1} to {2}{0}  Size: {3} bytes{0}  Time: {4} ms{0}  Transfer Rate: {5} MB/s{0}", "\r\n", pSource, 
-                    pDestination, fileSize, lnganzeit, Strings.Format(fileSize / (double)(lnganzeit * 1.024 * 1024d), "0.000"));
+                    pDestination, fileSize, lnganzeit, Strings.Format(fileSize / (lnganzeit * 1.024 * 1024d), "0.000"));
                 mShortResult = string.Format("{0}; {1}; {2} bytes; {3} ms; {4} MB/s", pSource, 
-                    pDestination, fileSize, lnganzeit, Strings.Format(fileSize / (double)(lnganzeit * 1.024 * 1024d), "0.000"));
+                    pDestination, fileSize, lnganzeit, Strings.Format(fileSize / (lnganzeit * 1.024 * 1024d), "0.000"));
                 if (pUseShortResult) AddText(mShortResult); else AddText(mResult);
             } catch (System.Exception ex) {
                 string errorText =
@@ -136,10 +136,10 @@ namespace ElraVan.DiskBench
                 mResult = string.Format("Copied {0} to {1}{2}  Files copied: {3}{2}  Size: {4} bytes{2}  Time: {5} ms{2}  Transfer Rate: {6} MB/s{2}", pSource, 
                     pDestination, "\r\n", 
                     mFilesCopied, mCopyDirSize,
-                    lnganzeit, Strings.Format(mCopyDirSize / (double)(lnganzeit * 1.024 * 1024d), "0.000"));
+                    lnganzeit, Strings.Format(mCopyDirSize / (lnganzeit * 1.024 * 1024d), "0.000"));
                 mShortResult = string.Format("{0}; {1}; {2} files copied ; {3} bytes; {4} ms; {5} MB/s", pSource, 
                     pDestination, mFilesCopied, mCopyDirSize,
-                    lnganzeit, Strings.Format(mCopyDirSize / (double)(lnganzeit * 1.024 * 1024d), "0.000"));
+                    lnganzeit, Strings.Format(mCopyDirSize / (lnganzeit * 1.024 * 1024d), "0.000"));
                 if (pUseShortResult) AddText(mShortResult); else AddText(mResult);
             } catch (System.Exception ex) {
                 string errorText =
@@ -230,12 +230,12 @@ namespace ElraVan.DiskBench
 
                 mResult = string.Format("Created file: {0}{1}  Size: {2} bytes{1}  Time: {3} ms{1}  Transfer Rate: {4} MB/s{1}", mDestination, "\r\n", 
                     mFilesize, lnganzeit, 
-                    Strings.Format(mFilesize / (double)(lnganzeit * 1.024 * 1024d), "0.000"));
+                    Strings.Format(mFilesize / (lnganzeit * 1.024 * 1024d), "0.000"));
                 // The size reported is the requested size, not the measured length of the written
                 // file.
                 mShortResult = string.Format("{0}; {1} bytes; {2} ms; {3} MB/s", mDestination, 
                     mFilesize, lnganzeit, 
-                    Strings.Format(mFilesize / (double)(lnganzeit * 1.024 * 1024d), "0.000"));
+                    Strings.Format(mFilesize / (lnganzeit * 1.024 * 1024d), "0.000"));
                 if (mUseShortResult) AddText(mShortResult); else AddText(mResult);
             } catch (System.Exception ex) {
                 string errorText =
@@ -298,10 +298,10 @@ namespace ElraVan.DiskBench
 
                 mResult = string.Format("Read file: {0}{1}  Size: {2} bytes{1}  Time: {3} ms{1}  Transfer Rate: {4} MB/s{1}", mDestination, "\r\n", 
                     fileSize, lnganzeit, 
-                    Strings.Format(fileSize / (double)(lnganzeit * 1.024 * 1024d), "0.000"));
+                    Strings.Format(fileSize / (lnganzeit * 1.024 * 1024d), "0.000"));
                 mShortResult = string.Format("{0}; {1} bytes; {2} ms; {3} MB/s", mDestination, 
                     fileSize, lnganzeit, 
-                    Strings.Format(fileSize / (double)(lnganzeit * 1.024 * 1024d), "0.000"));
+                    Strings.Format(fileSize / (lnganzeit * 1.024 * 1024d), "0.000"));
                 if (mUseShortResult) AddText(mShortResult); else AddText(mResult);
             } catch (System.Exception ex) {
                 string errorText =

@@ -75,7 +75,6 @@ Public Class DiskBenchmarks
         Dim lngTime As Long
         Dim TimeIt As New TimeIt
         Dim FileUtils As New FileUtilities
-        Dim objStringUtilities As New StringUtilities
 
         Try
 
@@ -139,7 +138,6 @@ Public Class DiskBenchmarks
         Dim lngTime As Long
         Dim DirCopy As FileTree
         Dim TimeIt As New TimeIt
-        Dim objStringUtilities As New StringUtilities
 
         Try
 
@@ -245,8 +243,6 @@ Public Class DiskBenchmarks
         Dim lngTime As Long
         Dim strString As String
         Dim TimeIt As New TimeIt
-        Dim FileUtils As New FileUtilities
-        Dim objStringUtilities As New StringUtilities
         Dim sw As IO.StreamWriter
 
         Try
@@ -332,7 +328,6 @@ Public Class DiskBenchmarks
         Dim intReadBufSize As Integer
         Dim lngTime As Long
         Dim TimeIt As New TimeIt
-        Dim objStringUtilities As New StringUtilities
 
         ' Here blocks is the buffer size in MB: 4 gives 4,194,304 bytes. It must stay below 2048
         ' so the Integer product fits.
@@ -341,8 +336,6 @@ Public Class DiskBenchmarks
         ReDim ReadBuffer(intReadBufSize)
 
         Try
-            FileUtils = New FileUtilities
-
             m_strState = ""
             m_strResult = ""
             m_strShortResult = ""

@@ -277,7 +277,6 @@ Friend Class FileUtilities
 
     Public Function GetFileString(ByVal p_strFileName As String, ByVal p_Encoding As Encoding) As String
         Dim b() As Byte
-        Dim strConvert As String
         Dim fsOutStream As FileStream
 
         Try
@@ -289,9 +288,7 @@ Friend Class FileUtilities
             fsOutStream.Read(b, 0, CInt(GetFileSize(p_strFileName)))
             fsOutStream.Close()
 
-            strConvert = p_Encoding.GetString(b)
-
-            Return strConvert
+            Return p_Encoding.GetString(b)
         Catch ex As Exception
             SetLastError(Err)
 
@@ -750,7 +747,6 @@ Friend Class FileUtilities
         Dim strRealZipFileSig1 As String
         Dim strRealZipFileSig2 As String
         Dim strData As String
-        Dim strTest As String
 
         Try
             ClearLastError()
@@ -780,8 +776,7 @@ Friend Class FileUtilities
             ' Encoding.Default uses in GetFirstBytesFromFile. The signature strings match the
             ' decoded bytes only because both sides use that code page.
             strData = GetFirstBytesFromFile(strFileName, 4)
-            strTest = strData
-            If strTest = strRealZipFileSig1 Then
+            If strData = strRealZipFileSig1 Then
                 Return True
             Else
                 IsRealZipFile = False
@@ -807,7 +802,6 @@ Friend Class FileUtilities
     Public Function IsRealRarFile(ByVal strFileName As String) As Boolean
         Dim strRealRarFileSig As String
         Dim strData As String
-        Dim strTest As String
 
         Try
             ClearLastError()
@@ -816,8 +810,7 @@ Friend Class FileUtilities
             strRealRarFileSig = "Rar!"
 
             strData = GetFirstBytesFromFile(strFileName, 4)
-            strTest = strData
-            If strTest = strRealRarFileSig Then
+            If strData = strRealRarFileSig Then
                 Return True
             Else
                 Return False
@@ -834,7 +827,6 @@ Friend Class FileUtilities
     Public Function IsRealAceFile(ByVal strFileName As String) As Boolean
         Dim strClue As String
         Dim strData As String
-        Dim strTest As String
 
         Try
             ClearLastError()
@@ -845,8 +837,7 @@ Friend Class FileUtilities
             ' Reads 14 bytes and keeps the last 7, so the signature is tested at offsets 7 to 13.
             strData = GetFirstBytesFromFile(strFileName, 14)
             strData = Microsoft.VisualBasic.Right(strData, 7)
-            strTest = strData
-            If strTest = strClue Then
+            If strData = strClue Then
                 Return True
             Else
                 Return False
@@ -863,7 +854,6 @@ Friend Class FileUtilities
     Public Function IsRealEXEFile(ByVal strFileName As String) As Boolean
         Dim strRealEXEFileSig As String
         Dim strData As String
-        Dim strTest As String
 
         Try
             ClearLastError()
@@ -875,8 +865,7 @@ Friend Class FileUtilities
             ' The comparison is exact over all 15 bytes, so only headers with these exact leading
             ' field values count as EXE files.
             strData = GetFirstBytesFromFile(strFileName, 15)
-            strTest = strData
-            If strTest = strRealEXEFileSig Then
+            If strData = strRealEXEFileSig Then
                 Return True
             Else
                 Return False

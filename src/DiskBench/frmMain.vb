@@ -150,7 +150,6 @@ Friend Class frmMain
     End Sub
 
     Public Sub AddText(ByVal p_strText As String)
-        Dim Util As StringUtilities = New StringUtilities()
         ' A command-line run logs from its worker thread; the controls are used on their own thread.
         If Me.InvokeRequired Then
             Me.Invoke(New Action(Of String)(AddressOf AddText), p_strText)
@@ -207,7 +206,6 @@ Friend Class frmMain
 
 
     Private Sub Execute()
-        Dim DiskBenchmark As DiskBenchmarks = New DiskBenchmarks()
         Try
             Me.Invoke(New MethodInvoker(Sub() Cursor = Cursors.WaitCursor))
 

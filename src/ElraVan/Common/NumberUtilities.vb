@@ -96,7 +96,6 @@ Namespace ElraVan.Common
 		  ByVal p_intStringLengthInBytes As Integer, _
 		  Optional ByVal p_intBitsPerByte As Integer = 8 _
 		) As String
-			Dim _intCounter As Integer ' Zählervariable
 			Dim _intCurrentNumberBlock As Integer ' Die aktuell anliegende Zahl als Wert.
 			Dim _idxBuilderLowerBound As Integer ' Die letzte Position des StringBuilderStrings.
 			Dim _strReturnString As New System.Text.StringBuilder ' Der String Builder

@@ -274,7 +274,6 @@ namespace ElraVan.DiskBench
             int bufferSize = checked(mBlocks * 1024 * 1024);
             byte[] Buffer = new byte[checked(bufferSize + 1)];
             try {
-                mFU = new FileUtilities();
                 mState = "";
                 mResult = "";
                 mShortResult = "";

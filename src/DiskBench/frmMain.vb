@@ -610,7 +610,7 @@ Friend Class frmMain
     End Sub
 
 
-    Private Sub txtFileSize_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtBlockSize.TextChanged
+    Private Sub txtBlockSize_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtBlockSize.TextChanged
         CalculateFileSize()
     End Sub
 
